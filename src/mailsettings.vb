@@ -200,8 +200,8 @@ Public Class mailsettings
 
    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
       ' Save the PDFMail_Path registry key value. That way, we still have it after the program has been installed if the user needs to use the bypass.
-      Dim sMailHelperDir As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
-      sMailHelperDir = (New System.Uri(sMailHelperDir)).LocalPath & "\"
+      Dim sMailHelperDir As String = (New System.Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath
+      sMailHelperDir = IO.Path.GetDirectoryName(sMailHelperDir) & "\"
       MySaveSetting1("BriviRex", PrinterName, "MailHelper path", sMailHelperDir)
 
       ' Use defaults for db-wide values, to
