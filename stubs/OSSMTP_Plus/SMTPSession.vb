@@ -53,14 +53,16 @@ Public Class SMTPSession
                 If CC <> "" Then message.CC.Add(CC)
                 If BCC <> "" Then message.Bcc.Add(BCC)
                 message.Subject = MessageSubject
-                If TimeStamp <> "" Then message.Headers.Add("Date", TimeStamp)
+                ' The framework stamps the Date header itself, so TimeStamp is not sent a second time.
                 Dim bodyEncoding As Mime.TransferEncoding = Mime.TransferEncoding.Base64
                 If ContentTransferEncoding.ToLower() = "quoted-printable" Then bodyEncoding = Mime.TransferEncoding.QuotedPrintable
-                Dim plainView As AlternateView = AlternateView.CreateAlternateViewFromString(MessageText, Text.Encoding.UTF8, "text/plain")
+                ' The text is the body, whose transfer encoding the framework picks, and the HTML its
+                ' alternative: Mono writes a broken MIME tree when both are alternative views beside
+                ' attachments, and has no BodyTransferEncoding.
+                message.Body = MessageText
+                message.BodyEncoding = Text.Encoding.UTF8
                 Dim htmlView As AlternateView = AlternateView.CreateAlternateViewFromString(MessageHTML, Text.Encoding.UTF8, "text/html")
-                plainView.TransferEncoding = bodyEncoding
                 htmlView.TransferEncoding = bodyEncoding
-                message.AlternateViews.Add(plainView)
                 message.AlternateViews.Add(htmlView)
                 For Each item As Attachment In Attachments
                     Dim part As New Mail.Attachment(item.FilePath)
