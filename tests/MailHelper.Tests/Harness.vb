@@ -45,7 +45,7 @@ Public MustInherit Class Harness
             serverPort = FreePort()
             server = Process.Start(New ProcessStartInfo("/usr/bin/python3",
                 "-m aiosmtpd -n -l 127.0.0.1:" & serverPort & " -c aiosmtpd.handlers.Mailbox " & MailDir) With {.UseShellExecute = False})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() server.Kill()
             For i As Integer = 1 To 100
                 Try
                     Using client As New TcpClient("127.0.0.1", serverPort)
@@ -76,9 +76,9 @@ Public MustInherit Class Harness
         listener.Stop()
     End Function
 
-    ''' <summary>The mails the SMTP server received, each as it was stored.</summary>
+    ''' <summary>The mails the SMTP server received, each as it was stored, with LF line ends.</summary>
     Protected Shared Function Mails() As String()
-        Return Directory.GetFiles(Path.Combine(MailDir, "new")).Select(Function(f) File.ReadAllText(f)).ToArray()
+        Return Directory.GetFiles(Path.Combine(MailDir, "new")).Select(Function(f) File.ReadAllText(f).Replace(vbCr, "")).ToArray()
     End Function
 
     Protected Shared Function DecodedSubject(ByVal mail As String) As String
