@@ -306,7 +306,7 @@ Module StartupModule
             MyMailForm.Text = "Win2PDF Mail Helper - " + PrinterName
             Application.Run(MyMailForm)
             If (DeleteFile) Then
-                File.Delete(MyGetSetting(WIN2PDF_COMPANY, PrinterName, SMTP_ATTACHMENT, ""))
+                File.Delete(If(MailAttachment <> "", MailAttachment, MyGetSetting(WIN2PDF_COMPANY, PrinterName, SMTP_ATTACHMENT, "")))
             End If
             Main = 0
         End If
