@@ -117,34 +117,41 @@ Public MustInherit Class Harness
 
     ''' <summary>
     ''' Starts the program as the user does, through Main. Each form that opens is handed once to
-    ''' onForm; each message box is recorded in Boxes and answered with BoxAnswer. Forms still open
-    ''' after 30 seconds are closed, so that a test fails instead of hanging.
+    ''' onForm; each message box is recorded in Boxes and answered with BoxAnswer. A form that onForm
+    ''' fails on, or that is still open after 30 seconds, is disposed, so that a test fails instead
+    ''' of hanging.
     ''' </summary>
     Protected Function Run(ByVal args As String(), Optional ByVal onForm As Action(Of Form) = Nothing) As Integer
-        Return Watch(Function() StartupModule.Main(args), onForm)
-    End Function
-
-    Protected Function Watch(ByVal work As Func(Of Integer), Optional ByVal onForm As Action(Of Form) = Nothing) As Integer
         Dim seen As New HashSet(Of Form)
+        Dim failure As Exception = Nothing
         Dim started As DateTime = DateTime.Now
         Using watcher As New Timer With {.Interval = 50}
             AddHandler watcher.Tick,
                 Sub()
                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                         If DateTime.Now - started > TimeSpan.FromSeconds(30) Then
-                            f.Close()
+                            failure = New TimeoutException(f.GetType().Name & " was still open")
+                            f.Dispose()
                         ElseIf Not f.Visible OrElse Not seen.Add(f) Then
                         ElseIf f.GetType().Name = "MessageBoxForm" Then
                             Boxes.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                             f.DialogResult = BoxAnswer
                         ElseIf onForm IsNot Nothing Then
                             ' Posted, not called: Mono holds a timer's ticks while its handler runs.
-                            f.BeginInvoke(onForm, f)
+                            f.BeginInvoke(New Action(Sub()
+                                                         Try
+                                                             onForm(f)
+                                                         Catch ex As Exception
+                                                             failure = ex
+                                                             f.Dispose()
+                                                         End Try
+                                                     End Sub))
                         End If
                     Next
                 End Sub
             watcher.Start()
-            Return work()
+            Run = StartupModule.Main(args)
         End Using
+        If failure IsNot Nothing Then Throw New Exception("While the program ran: " & failure.Message, failure)
     End Function
 End Class
