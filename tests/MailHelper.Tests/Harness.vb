@@ -128,12 +128,15 @@ Public MustInherit Class Harness
         Using watcher As New Timer With {.Interval = 50}
             AddHandler watcher.Tick,
                 Sub()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    Dim forms As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
+                    ' A form is handed on only once no box is open: a box can open in its Load.
+                    Dim boxOpen As Boolean = forms.Any(Function(f) IsBox(f))
+                    For Each f As Form In forms
                         If DateTime.Now - started > TimeSpan.FromSeconds(30) Then
                             failure = New TimeoutException(f.GetType().Name & " was still open")
                             f.Dispose()
-                        ElseIf Not f.Visible OrElse Not seen.Add(f) Then
-                        ElseIf f.GetType().Name = "MessageBoxForm" Then
+                        ElseIf Not f.Visible OrElse (boxOpen And Not IsBox(f)) OrElse Not seen.Add(f) Then
+                        ElseIf IsBox(f) Then
                             Boxes.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                             f.DialogResult = BoxAnswer
                         ElseIf onForm IsNot Nothing Then
@@ -153,5 +156,9 @@ Public MustInherit Class Harness
             Run = StartupModule.Main(args)
         End Using
         If failure IsNot Nothing Then Throw New Exception("While the program ran: " & failure.Message, failure)
+    End Function
+
+    Private Shared Function IsBox(ByVal f As Form) As Boolean
+        Return f.GetType().Name = "MessageBoxForm"
     End Function
 End Class

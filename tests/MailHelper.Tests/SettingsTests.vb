@@ -48,6 +48,16 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub TheSettingsOfferToStopAutoSendWhenItIsOn()
+        MySaveSetting(WIN2PDF_COMPANY, Printer, REGSTR_MAIL_AUTO_SEND, "1")
+        BoxAnswer = DialogResult.Yes
+        Run({"CONFIG", Printer}, Sub(f) CType(f, mailsettings).btnCancel.PerformClick())
+
+        Assert.Equal({"Auto-send email is enabled. Stop Auto-sending email?"}, Boxes)
+        Assert.Equal("0", Setting(REGSTR_MAIL_AUTO_SEND))
+    End Sub
+
+    <Fact>
     Public Sub ProviderPresetAndMailMethodSwitchTheFields()
         Dim seen As New List(Of Object)
         Run({"CONFIG", Printer}, Sub(f)
