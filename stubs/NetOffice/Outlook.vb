@@ -71,8 +71,8 @@ Public Class Attachments
 End Class
 
 Public Class Attachment
-    Public Property Source As String
-    Public Property DisplayName As String
+    Friend Property Source As String
+    Friend Property DisplayName As String
 End Class
 
 Public Class _NameSpace

@@ -20,6 +20,7 @@ Public Class SMTPSession
     Public Property Port As Integer = 25
     Public Property Username As String = ""
     Public Property Password As String = ""
+    ' Kept only: the framework's SmtpClient gives the client's name in EHLO itself.
     Public Property ClientHostName As String = ""
     Public Property ContentTransferEncoding As String = ""
     Public Property AuthenticationType As authentication_type = authentication_type.authentication_none

@@ -74,19 +74,21 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub MyGetSettingLooksInThePrinterThenTheSharedSectionThenTheDefault()
-        Assert.Equal("default", MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default"))
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\" & WIN2PDF_COMPANY & "\" & WIN2PDF_PRODUCT)
-            key.SetValue("Probe", "shared registry")
-        End Using
-        Assert.Equal("shared registry", MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default"))
+        Dim lookup As Func(Of String) = Function() MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default")
+        Dim inRegistry As Action(Of String, String) = Sub(section, value)
+                                                          Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\" & WIN2PDF_COMPANY & "\" & section)
+                                                              key.SetValue("Probe", value)
+                                                          End Using
+                                                      End Sub
+        Assert.Equal("default", lookup())
+        inRegistry(WIN2PDF_PRODUCT, "shared registry")
+        Assert.Equal("shared registry", lookup())
         MySaveSetting(WIN2PDF_COMPANY, WIN2PDF_PRODUCT, "Probe", "shared")
-        Assert.Equal("shared", MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default"))
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\" & WIN2PDF_COMPANY & "\" & Printer)
-            key.SetValue("Probe", "printer registry")
-        End Using
-        Assert.Equal("printer registry", MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default"))
+        Assert.Equal("shared", lookup())
+        inRegistry(Printer, "printer registry")
+        Assert.Equal("printer registry", lookup())
         MySaveSetting(WIN2PDF_COMPANY, Printer, "Probe", "printer")
-        Assert.Equal("printer", MyGetSetting(WIN2PDF_COMPANY, Printer, "Probe", "default"))
+        Assert.Equal("printer", lookup())
     End Sub
 
     <Fact>
