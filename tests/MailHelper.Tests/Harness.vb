@@ -16,6 +16,7 @@ Public MustInherit Class Harness
     Protected Const Printer As String = "Mail Test Printer"
     Protected Const Key As String = ",:*&%#@?"
     Protected Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "mailhelper-tests-work")
+    Private Shared ReadOnly MailDir As String = Path.Combine(Path.GetTempPath(), "mailhelper-tests-maildir")
     Private Shared server As Process
     Private Shared serverPort As Integer
     Protected ReadOnly Boxes As New List(Of String)
@@ -61,12 +62,6 @@ Public MustInherit Class Harness
         Next
         Return serverPort
     End Function
-
-    Private Shared ReadOnly Property MailDir As String
-        Get
-            Return Path.Combine(Path.GetTempPath(), "mailhelper-tests-maildir")
-        End Get
-    End Property
 
     ''' <summary>A port on 127.0.0.1 that nothing listens on.</summary>
     Protected Shared Function FreePort() As Integer
