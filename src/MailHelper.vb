@@ -666,7 +666,7 @@ Partial Public Class MailHelper
                                         txtAddress.Text = txtAddress.Text & ","
                                     End If
                                     i = i + 1
-                                    txtAddress.Text = txtAddress.Text + oAE.GetContact.Email1Address.ToString()
+                                    txtAddress.Text = txtAddress.Text + oAE.Address
 
                                 ElseIf [oR].Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olCC Then
                                     If j = 0 Then
@@ -675,7 +675,7 @@ Partial Public Class MailHelper
                                         txtCCAddress.Text = txtCCAddress.Text & ","
                                     End If
                                     j = j + 1
-                                    txtCCAddress.Text = txtCCAddress.Text + oAE.GetContact.Email1Address.ToString()
+                                    txtCCAddress.Text = txtCCAddress.Text + oAE.Address
 
                                 ElseIf [oR].Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olBCC Then
                                     If k = 0 Then
@@ -684,7 +684,7 @@ Partial Public Class MailHelper
                                         txtBCCAddress.Text = txtBCCAddress.Text & ","
                                     End If
                                     k = k + 1
-                                    txtBCCAddress.Text = txtBCCAddress.Text + oAE.GetContact.Email1Address.ToString()
+                                    txtBCCAddress.Text = txtBCCAddress.Text + oAE.Address
 
                                 End If
 

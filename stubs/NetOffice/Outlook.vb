@@ -1,8 +1,10 @@
 ' Stand-in for Outlook as MailHelper.vb sees it through NetOffice.OutlookApi; there is no COM and
 ' no Outlook here. A mail item's Display prints the draft on standard output in place of Outlook's
 ' compose window. The address book is the text file named by the environment variable
-' OUTLOOK_ADDRESS_BOOK: one contact a line, "name;address;type", where type (To, Cc or Bcc) is what
-' was picked for it in the select-names dialog. Without that file the address book calls fail.
+' OUTLOOK_ADDRESS_BOOK: one address entry a line, "name;address;type", where type (To, Cc or Bcc) is
+' what was picked for it in the select-names dialog. Lines with the same name are one contact's
+' addresses, the first its Email1Address; a line with no name is an address typed into the dialog,
+' which has no contact. Without that file the address book calls fail.
 Namespace Enums
     Public Enum OlItemType
         olMailItem = 0
@@ -87,7 +89,7 @@ Public Class _NameSpace
         For Each line As String In IO.File.ReadAllLines(path)
             Dim fields As String() = line.Split(";"c)
             If fields.Length = 3 Then
-                entries.Add(New AddressEntry With {.EntryID = CStr(entries.Count), .Address = fields(1).Trim,
+                entries.Add(New AddressEntry With {.EntryID = CStr(entries.Count), .Name = fields(0).Trim, .Address = fields(1).Trim, .Book = entries,
                     .Type = [Enum].Parse(GetType(Enums.OlMailRecipientType), "ol" & fields(2).Trim, True)})
             End If
         Next
@@ -159,11 +161,14 @@ End Class
 
 Public Class AddressEntry
     Friend Property EntryID As String
-    Friend Property Address As String
+    Friend Property Name As String
+    Public Property Address As String
     Friend Property Type As Integer
+    Friend Property Book As List(Of AddressEntry)
 
     Public Function GetContact() As ContactItem
-        Return New ContactItem With {.Email1Address = Address}
+        If Name = "" Then Return Nothing
+        Return New ContactItem With {.Email1Address = Book.Find(Function(entry) entry.Name = Name).Address}
     End Function
 End Class
 

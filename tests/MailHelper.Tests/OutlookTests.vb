@@ -30,7 +30,8 @@ Public Class OutlookTests
     Public Sub AddressBookPicksFillEachFieldByTypeAndAMissingBookChangesNothing()
         Configure(FreePort())
         Dim book As String = IO.Path.Combine(Work, "contacts.txt")
-        IO.File.WriteAllLines(book, {"Ann Lee;ann@example.org;To", "Bo Ek;bo@example.org;To", "Cy Day;cy@example.org;Bcc"})
+        ' Ann Lee's second address, and an address typed into the dialog, which has no contact.
+        IO.File.WriteAllLines(book, {"Ann Lee;ann@example.org;To", ";bo@example.org;To", "Ann Lee;ann@home.example;Bcc"})
         Dim fields As New List(Of String)
         Run({Printer, MakePdf("a.pdf"), "old@example.org", "keep@example.org", "", "Subject", "Note"},
             Sub(f)
@@ -44,7 +45,7 @@ Public Class OutlookTests
                 form.btnCancel.PerformClick()
             End Sub)
 
-        Assert.Equal({"old@example.org", "keep@example.org", "", "ann@example.org,bo@example.org", "keep@example.org", "cy@example.org"}, fields)
+        Assert.Equal({"old@example.org", "keep@example.org", "", "ann@example.org,bo@example.org", "keep@example.org", "ann@home.example"}, fields)
         Assert.Contains("The Outlook address book could not be opened.", EventLogText())
         Assert.Empty(Boxes)
     End Sub
