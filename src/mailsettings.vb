@@ -94,8 +94,8 @@ Public Class mailsettings
          If sGetAuthentication = "" Then sGetAuthentication = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "SMTPDefaultAuthenticationEncrypted", ""), ",:*&%#@?")
       End If
       ' OK to use or, if still blank, the presets will apply.
-      If sGetAuthentication = "1" Then
-         Me.chkAuthentication.Checked = True
+      If sGetAuthentication <> "" Then
+         Me.chkAuthentication.Checked = (sGetAuthentication = "1")
       End If
 
       ' retrieve the user/printer value. Validate it.
@@ -106,9 +106,9 @@ Public Class mailsettings
          ' validate the db-wide value, or if it failed, use the admin's default.
          If sGetSSL = "" Then sGetSSL = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "PDFMailDefaultRequireSSLEncrypted", ""), ",:*&%#@?")
       End If
-      ' Use if 1, ignore all other values.
-      If sGetSSL = "1" Then
-         Me.chkSSL.Checked = True
+      ' Use if set: 1 is on, any other value off.
+      If sGetSSL <> "" Then
+         Me.chkSSL.Checked = (sGetSSL = "1")
       End If
       ' OK to use or, if still blank, the presets will apply.
 
@@ -267,10 +267,10 @@ Public Class mailsettings
    End Sub
 
    Private Sub rboMAPI_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rboMAPI.CheckedChanged
-      Me.lblSMTPPassword.Enabled = Me.rboMailHelper.Checked
-      Me.lblSMTPUserName.Enabled = Me.rboMailHelper.Checked
-      Me.txtSMTPPassword.Enabled = Me.rboMailHelper.Checked
-      Me.txtSMTPUserName.Enabled = Me.rboMailHelper.Checked
+      Me.lblSMTPPassword.Enabled = Me.rboMailHelper.Checked And Me.chkAuthentication.Checked
+      Me.lblSMTPUserName.Enabled = Me.rboMailHelper.Checked And Me.chkAuthentication.Checked
+      Me.txtSMTPPassword.Enabled = Me.rboMailHelper.Checked And Me.chkAuthentication.Checked
+      Me.txtSMTPUserName.Enabled = Me.rboMailHelper.Checked And Me.chkAuthentication.Checked
       Me.txtSMTPPort.Enabled = Me.rboMailHelper.Checked
       Me.chkAuthentication.Enabled = Me.rboMailHelper.Checked
       Me.txtSMTPServerName.Enabled = Me.rboMailHelper.Checked
