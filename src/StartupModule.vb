@@ -137,7 +137,7 @@ Module StartupModule
                 Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
                 Return encoding.GetString(ms.ToArray)
             Catch ex As Exception
-                Return ex.Message
+                Return ""
             End Try
         Else
             Return (strText)
