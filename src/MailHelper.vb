@@ -548,9 +548,9 @@ Partial Public Class MailHelper
 
     End Sub
     Protected Overrides Sub WndProc(ByRef M As Message)
-        If M.Msg = &H112 Then ' WM_SYSCOMMAND
+        If M.Msg = WM_SYSCOMMAND Then
             Select Case M.WParam.ToInt32
-                Case &HF060    ' SC_CLOSE
+                Case SC_CLOSE
                     ' As in btnCancel_Click, this covers the title-bar close button; without it a
                     ' rejected address keeps the form open.
                     txtAddress.CausesValidation = False

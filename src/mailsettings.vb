@@ -5,8 +5,8 @@ Public Class mailsettings
    ' don't validate the text fields when the window is closed
    ' from its system menu or title bar
    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-      If m.Msg = &H112& Then
-         If m.WParam.ToInt32 = &HF060& Then
+      If m.Msg = WM_SYSCOMMAND Then
+         If m.WParam.ToInt32 = SC_CLOSE Then
             Me.txtSMTPFrom.CausesValidation = False
             Me.txtSMTPPort.CausesValidation = False
          End If
