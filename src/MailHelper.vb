@@ -432,19 +432,19 @@ Partial Public Class MailHelper
         End If
 
 
-        Dim tempstring As String = MyGetSetting("BriviRex", PrinterName, "PDFMailPort", "")
-        If tempstring = "" Then
-            tempstring = Decrypt(MyGetSetting("BriviRex", PrinterName, "SMTPPortEncrypted", ""), ",:*&%#@?")
-            If tempstring = "" Then
-                tempstring = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "SMTPDefaultPortEncrypted", ""), ",:*&%#@?")
+        Dim portSetting As String = MyGetSetting("BriviRex", PrinterName, "PDFMailPort", "")
+        If portSetting = "" Then
+            portSetting = Decrypt(MyGetSetting("BriviRex", PrinterName, "SMTPPortEncrypted", ""), ",:*&%#@?")
+            If portSetting = "" Then
+                portSetting = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "SMTPDefaultPortEncrypted", ""), ",:*&%#@?")
             End If
         End If
 
-        If tempstring = "" Then
+        If portSetting = "" Then
             smtpPort = 25
         Else
             ' A non-numeric port makes CType throw out of Load, while an empty one keeps 25.
-            smtpPort = CType(tempstring, Integer)
+            smtpPort = CType(portSetting, Integer)
         End If
 
         smtppassword = MyGetSetting("BriviRex", PrinterName, "PDFMailPassword", "")
@@ -459,26 +459,26 @@ Partial Public Class MailHelper
 
         ' This key controls login authentication. Only exactly "1" turns it on, and any other
         ' value leaves smtpAuthentication False.
-        Dim usessl As String = MyGetSetting("BriviRex", PrinterName, "PDFMailAuthentication", "")
-        If usessl = "" Then
-            usessl = Decrypt(MyGetSetting("BriviRex", PrinterName, "SMTPAuthenticationEncrypted", ""), ",:*&%#@?")
-            If usessl = "" Then
-                usessl = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "SMTPDefaultAuthenticationEncrypted", ""), ",:*&%#@?")
+        Dim useAuthentication As String = MyGetSetting("BriviRex", PrinterName, "PDFMailAuthentication", "")
+        If useAuthentication = "" Then
+            useAuthentication = Decrypt(MyGetSetting("BriviRex", PrinterName, "SMTPAuthenticationEncrypted", ""), ",:*&%#@?")
+            If useAuthentication = "" Then
+                useAuthentication = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "SMTPDefaultAuthenticationEncrypted", ""), ",:*&%#@?")
             End If
         End If
-        If usessl = "1" Then
+        If useAuthentication = "1" Then
             smtpAuthentication = True
         End If
 
-        Dim usessl_encrypted As String = MyGetSetting("BriviRex", PrinterName, "PDFMailRequireSSL", "")
-        If usessl_encrypted = "" Then
-            usessl_encrypted = Decrypt(MyGetSetting("BriviRex", PrinterName, "PDFMailRequireSSLEncrypted", ""), ",:*&%#@?")
-            If usessl_encrypted = "" Then
-                usessl_encrypted = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "PDFMailDefaultRequireSSLEncrypted", ""), ",:*&%#@?")
+        Dim requireSSL As String = MyGetSetting("BriviRex", PrinterName, "PDFMailRequireSSL", "")
+        If requireSSL = "" Then
+            requireSSL = Decrypt(MyGetSetting("BriviRex", PrinterName, "PDFMailRequireSSLEncrypted", ""), ",:*&%#@?")
+            If requireSSL = "" Then
+                requireSSL = Decrypt(MyGetSetting("BriviRex", "Win2PDF", "PDFMailDefaultRequireSSLEncrypted", ""), ",:*&%#@?")
             End If
         End If
         ' Only exactly "1" turns SSL on.
-        If usessl_encrypted = "1" Then
+        If requireSSL = "1" Then
             smtpSSL = True
         End If
         ' Setting Checked to True raises CheckedChanged, so in interactive mode the auto-send
@@ -656,10 +656,10 @@ Partial Public Class MailHelper
                             Dim i As Integer = 0
                             Dim j As Integer = 0
                             Dim k As Integer = 0
-                            For Each [oR] As NetOffice.OutlookApi.Recipient In oSND.Recipients
-                                Dim sID As String = [oR].EntryID
+                            For Each oRecipient As NetOffice.OutlookApi.Recipient In oSND.Recipients
+                                Dim sID As String = oRecipient.EntryID
                                 Dim oAE As NetOffice.OutlookApi.AddressEntry = oNS.GetAddressEntryFromID(sID)
-                                If [oR].Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olTo Then
+                                If oRecipient.Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olTo Then
                                     If i = 0 Then
                                         txtAddress.Text = ""
                                     Else
@@ -668,7 +668,7 @@ Partial Public Class MailHelper
                                     i = i + 1
                                     txtAddress.Text = txtAddress.Text + oAE.Address
 
-                                ElseIf [oR].Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olCC Then
+                                ElseIf oRecipient.Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olCC Then
                                     If j = 0 Then
                                         txtCCAddress.Text = ""
                                     Else
@@ -677,7 +677,7 @@ Partial Public Class MailHelper
                                     j = j + 1
                                     txtCCAddress.Text = txtCCAddress.Text + oAE.Address
 
-                                ElseIf [oR].Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olBCC Then
+                                ElseIf oRecipient.Type = NetOffice.OutlookApi.Enums.OlMailRecipientType.olBCC Then
                                     If k = 0 Then
                                         txtBCCAddress.Text = ""
                                     Else

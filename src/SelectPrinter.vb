@@ -4,19 +4,19 @@ Public Class SelectPrinter
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim objSearcher As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_Printer")
-        Dim Loop1 As Integer = 0
+        Dim printerCount As Integer = 0
         CenterForm(Me, Me.ParentForm)
         For Each objReturn As ManagementObject In objSearcher.Get()
             If (objReturn.Item("DriverName").ToString.Equals("Win2PDF-A")) Then
                 cboInstalledPrinters.Items.Add(objReturn.Item("Name"))
-                Loop1 += 1
+                printerCount += 1
             End If
         Next
-        If (Loop1 > 0) Then cboInstalledPrinters.SelectedIndex = 0
-        if (Loop1 = 0) then
+        If (printerCount > 0) Then cboInstalledPrinters.SelectedIndex = 0
+        if (printerCount = 0) then
             MessageBox.Show("Win2PDF is not installed", "Win2PDF Mail Helper", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Close
-        ElseIf (Loop1 = 1) then
+        ElseIf (printerCount = 1) then
             printer = cboInstalledPrinters.SelectedItem.ToString
             Close
         End If

@@ -145,8 +145,8 @@ Public Class mailsettings
       ' MAPIModule.ShowAutoSendMsg, removed calls to getmailsettings
       ' by assigning outside variables.
 
-      Dim bAutoSend As String = MyGetSetting("BriviRex", PrinterName, "PDFMailAutoSend", "0")
-      If bAutoSend.Equals("1") Then
+      Dim sAutoSend As String = MyGetSetting("BriviRex", PrinterName, "PDFMailAutoSend", "0")
+      If sAutoSend.Equals("1") Then
          If System.Windows.Forms.MessageBox.Show("Auto-send email is enabled. Stop Auto-sending email?", _
                                             "Win2PDF Mail Helper", System.Windows.Forms.MessageBoxButtons.YesNo, _
                                             System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
