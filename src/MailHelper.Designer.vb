@@ -14,12 +14,12 @@ Partial Public Class MailHelper
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents btnAddressBook As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnCC As System.Windows.Forms.Button
     Friend WithEvents btnBCC As System.Windows.Forms.Button
     Friend WithEvents chkAutoSend As System.Windows.Forms.CheckBox
     Friend WithEvents txtAddress As System.Windows.Forms.TextBox
     Friend WithEvents txtSubject As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblSubject As System.Windows.Forms.Label
     Friend WithEvents btnOK As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents txtMailNote As System.Windows.Forms.TextBox
@@ -39,7 +39,7 @@ Partial Public Class MailHelper
         Me.txtAddress = New System.Windows.Forms.TextBox
         Me.txtMailNote = New System.Windows.Forms.TextBox
         Me.txtSubject = New System.Windows.Forms.TextBox
-        Me.Label2 = New System.Windows.Forms.Label
+        Me.lblSubject = New System.Windows.Forms.Label
         Me.lblAttachment = New System.Windows.Forms.Label
         Me.btnOK = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
@@ -52,7 +52,7 @@ Partial Public Class MailHelper
         Me.txtBCCAddress = New System.Windows.Forms.TextBox
         Me.erpBCCAddresses = New System.Windows.Forms.ErrorProvider(Me.components)
         Me.btnAddressBook = New System.Windows.Forms.Button
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.btnCC = New System.Windows.Forms.Button
         Me.btnBCC = New System.Windows.Forms.Button
         Me.chkAutoSend = New System.Windows.Forms.CheckBox
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -87,15 +87,15 @@ Partial Public Class MailHelper
         Me.txtSubject.Size = New System.Drawing.Size(928, 31)
         Me.txtSubject.TabIndex = 7
         '
-        'Label2
+        'lblSubject
         '
-        Me.Label2.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label2.Location = New System.Drawing.Point(21, 101)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(75, 31)
-        Me.Label2.TabIndex = 6
-        Me.Label2.Text = "S&ubject:"
-        Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblSubject.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblSubject.Location = New System.Drawing.Point(21, 101)
+        Me.lblSubject.Name = "lblSubject"
+        Me.lblSubject.Size = New System.Drawing.Size(75, 31)
+        Me.lblSubject.TabIndex = 6
+        Me.lblSubject.Text = "S&ubject:"
+        Me.lblSubject.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'lblAttachment
         '
@@ -189,15 +189,15 @@ Partial Public Class MailHelper
         Me.btnAddressBook.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.btnAddressBook.UseVisualStyleBackColor = True
         '
-        'Button1
+        'btnCC
         '
-        Me.Button1.Location = New System.Drawing.Point(29, 60)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(57, 31)
-        Me.Button1.TabIndex = 15
-        Me.Button1.Text = "Cc:"
-        Me.Button1.TextAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnCC.Location = New System.Drawing.Point(29, 60)
+        Me.btnCC.Name = "btnCC"
+        Me.btnCC.Size = New System.Drawing.Size(57, 31)
+        Me.btnCC.TabIndex = 15
+        Me.btnCC.Text = "Cc:"
+        Me.btnCC.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnCC.UseVisualStyleBackColor = True
         '
         'btnBCC
         '
@@ -225,7 +225,7 @@ Partial Public Class MailHelper
         Me.ClientSize = New System.Drawing.Size(1046, 544)
         Me.Controls.Add(Me.chkAutoSend)
         Me.Controls.Add(Me.btnBCC)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnCC)
         Me.Controls.Add(Me.btnAddressBook)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.txtBCCAddress)
@@ -238,7 +238,7 @@ Partial Public Class MailHelper
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.lblAttachment)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblSubject)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "MailHelper"
         Me.Text = APPNAME

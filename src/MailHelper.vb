@@ -708,7 +708,7 @@ Partial Public Class MailHelper
     ''' All three address buttons open the same picker. The field a name lands in depends on the
     ''' type chosen in the dialog, not on the button pressed.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddressBook.Click
+    Private Sub btnAddressBook_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddressBook.Click
         Try
 
             Outlook_Address()
@@ -723,7 +723,7 @@ Partial Public Class MailHelper
         End Try
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnCC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCC.Click
 
 
         Try

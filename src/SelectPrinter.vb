@@ -2,7 +2,7 @@ Imports System.Management
 Public Class SelectPrinter
     Public printer As String = ""
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub SelectPrinter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim objSearcher As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_Printer")
         Dim printerCount As Integer = 0
         CenterForm(Me, Me.ParentForm)
