@@ -200,7 +200,7 @@ Partial Public Class MailHelper
                     ' The "r" format of a DateTimeOffset converts to UTC and ends in "GMT",
                     ' whatever the local offset.
                     .TimeStamp = DateTimeOffset.Now.ToString("r")
-                    If (smtpAttachment.Length > 0) Then .Attachments.Add(New OSSMTP_Plus.Attachment(smtpAttachment.ToString))
+                    If (smtpAttachment.Length > 0) Then .Attachments.Add(New OSSMTP_Plus.Attachment(smtpAttachment))
 
                     .SendEmail()
                     ' The wait counts Sleep(1) calls, not elapsed time. Each call sleeps at least
@@ -326,9 +326,8 @@ Partial Public Class MailHelper
                     .To = txtAddress.Text
                     'verify these boundaries on attachment collection indexing
                     attachments = .Attachments
-                    ' The position argument evaluates to 1, and the display name is the file name
-                    ' without its folder.
-                    attachment = attachments.Add(smtpAttachment, NetOffice.OutlookApi.Enums.OlAttachmentType.olByValue, Convert.ToInt32("0") + 1, attachmentStripped)
+                    ' The display name is the file name without its folder.
+                    attachment = attachments.Add(smtpAttachment, NetOffice.OutlookApi.Enums.OlAttachmentType.olByValue, 1, attachmentStripped)
 
                     ' Display(True) shows the compose window modally, so this call returns only
                     ' after that window closes.
