@@ -6,7 +6,7 @@ Public Class OutlookTests
     Inherits Harness
 
     <Fact>
-    Public Sub TheOutlookMailMethodHandsToSubjectAndPdfToOutlook()
+    Public Sub TheOutlookMailMethodHandsTheRecipientSubjectAndPdfToOutlook()
         Configure(SmtpPort())
         Registry.CurrentUser.CreateSubKey("Software\" & WIN2PDF_COMPANY & "\" & Printer).Close()
         MySaveSettingDword(WIN2PDF_COMPANY, Printer, MAILHELPER_ENABLED, 2)

@@ -5,7 +5,7 @@ Public Class SettingsTests
     Inherits Harness
 
     <Fact>
-    Public Sub SettingsOkdAreStoredEncryptedPerPrinterAndAsDefaultAndLoadBack()
+    Public Sub SettingsSavedWithOkAreStoredEncryptedPerPrinterAndAsDefaultAndLoadBack()
         Run({"CONFIG", Printer}, Sub(f)
                                      Dim settings As mailsettings = CType(f, mailsettings)
                                      settings.txtSMTPServerName.Text = "mail.example.org"
