@@ -2,9 +2,8 @@
 ' no Outlook here. A mail item's Display prints the draft on standard output in place of Outlook's
 ' compose window. The address book is the text file named by the environment variable
 ' OUTLOOK_ADDRESS_BOOK: one address entry a line, "name;address;type", where type (To, Cc or Bcc) is
-' what was picked for it in the select-names dialog. Lines with the same name are one contact's
-' addresses, the first its Email1Address; a line with no name is an address typed into the dialog,
-' which has no contact. Without that file the address book calls fail.
+' what was picked for it in the select-names dialog; the name is the entry's display name, and a
+' line with none is an address typed into the dialog. Without that file the address book calls fail.
 Namespace Enums
     Public Enum OlItemType
         olMailItem = 0
@@ -89,7 +88,7 @@ Public Class _NameSpace
         For Each line As String In IO.File.ReadAllLines(path)
             Dim fields As String() = line.Split(";"c)
             If fields.Length = 3 Then
-                entries.Add(New AddressEntry With {.EntryID = CStr(entries.Count), .Name = fields(0).Trim, .Address = fields(1).Trim, .Book = entries,
+                entries.Add(New AddressEntry With {.EntryID = CStr(entries.Count), .Address = fields(1).Trim,
                     .Type = [Enum].Parse(GetType(Enums.OlMailRecipientType), "ol" & fields(2).Trim, True)})
             End If
         Next
@@ -161,17 +160,6 @@ End Class
 
 Public Class AddressEntry
     Friend Property EntryID As String
-    Friend Property Name As String
     Public Property Address As String
     Friend Property Type As Integer
-    Friend Property Book As List(Of AddressEntry)
-
-    Public Function GetContact() As ContactItem
-        If Name = "" Then Return Nothing
-        Return New ContactItem With {.Email1Address = Book.Find(Function(entry) entry.Name = Name).Address}
-    End Function
-End Class
-
-Public Class ContactItem
-    Public Property Email1Address As String
 End Class
